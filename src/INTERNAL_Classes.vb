@@ -1,0 +1,255 @@
+Imports System.Windows
+
+#Region "WinJobEdit"
+
+Partial Public Class winCrewEdit
+
+    Private m_Crew As clsCrew
+    Private isSelectable As Boolean
+
+
+    Sub Populate(ByVal CrewMember As clsCrew, JobFunction As clsCrewJob)
+
+        Try
+
+            m_Crew = CrewMember
+
+            'Parse FirstName | MiddleName | LastName:
+            Dim x() As String = CrewMember.ParsedName.Split("|")
+
+            ' ParsedName must hold at least two "|" separators; with fewer, indexing throws, the
+            ' error is shown and the remaining fields stay empty.
+            txtFirstName.Text = x(0)
+            txtMiddleName.Text = x(1)
+            txtLastName.Text = x(2)
+
+            With CrewMember
+
+                txtBirthYear.Text = .BirthYear.ToString()
+                txtCreditedAs.Text = .CreditedAs
+                isSelectable = .IsSelectable
+
+            End With
+
+            ' Items are appended, so calling Populate twice lists every section and role twice.
+            PopulateSection(JobFunction.Department)
+            PopulateRole(JobFunction.Department, JobFunction.Job)
+
+
+        Catch ex As Exception
+            clsError.ShowError(ex)
+        End Try
+
+    End Sub
+
+    Private Sub PopulateSection(pSection As String)
+
+        Try
+
+            For Each section As String In clsCommon.CrewSectionList
+
+                cboSection.Items.Add(section)
+
+                If section = pSection Then
+                    cboSection.SelectedItem = section
+                End If
+
+            Next
+
+
+        Catch ex As Exception
+            clsError.ShowError(ex)
+        End Try
+
+    End Sub
+
+    Private Sub PopulateRole(pSection As String, pRole As String)
+
+        Try
+
+            Dim arr = clsCommon.CrewRoleList(pSection)
+
+            For Each rolename In arr
+
+                cboRole.Items.Add(rolename)
+
+                If rolename = pRole Then
+                    cboRole.SelectedItem = rolename
+                End If
+
+            Next
+
+            ' A job not in the department's list falls back to "Other" and makes the member
+            ' selectable.
+            If cboRole.SelectedIndex = -1 Then
+                cboRole.SelectedItem = "Other"
+                isSelectable = True
+            End If
+
+
+
+        Catch ex As Exception
+            clsError.ShowError(ex)
+        End Try
+
+    End Sub
+
+
+    Private Sub btnCancel_Click(sender As Object, e As RoutedEventArgs) Handles btnCancel.Click
+        Me.DialogResult = False
+    End Sub
+
+    Private Sub btnOK_Click(sender As Object, e As RoutedEventArgs) Handles btnOK.Click
+        Me.DialogResult = True
+    End Sub
+    Private Sub btnCopyName_Click(sender As Object, e As RoutedEventArgs) Handles btnCopyName.Click
+
+        txtCreditedAs.Text = String.Format("{0} {1} {2}", txtFirstName.Text, txtMiddleName.Text, txtLastName.Text).Trim().Replace("  ", " ")
+
+    End Sub
+
+    ''' <summary>
+    ''' Each read builds a new clsCrew, so two reads give two separate objects.
+    ''' </summary>
+    Public ReadOnly Property CrewMember As clsCrew
+        Get
+
+            Try
+
+                'Compile FullName:
+                Dim strFullName As String = String.Format("{0} {1} {2}", txtFirstName.Text, txtMiddleName.Text, txtLastName.Text)
+                ' An empty middle name gives "Tom  Hanks", collapsed here to "Tom Hanks"; without
+                ' Trim, an empty first name leaves a leading space.
+                strFullName = strFullName.Replace("  ", " ")
+
+                ' Empty parts are kept, so "Tom||Hanks" splits back into the same three boxes in
+                ' Populate.
+                Dim strParsedName As String = String.Format("{0}|{1}|{2}", txtFirstName.Text, txtMiddleName.Text, txtLastName.Text)
+
+                ' Department and Job start from the member given to Populate and are replaced
+                ' below, so Populate must run before this is read.
+                CrewMember = New clsCrew(strFullName, m_Crew.Department, m_Crew.Job)
+                With CrewMember
+
+                    'Simple Properties:
+                    .BirthYear = CInt(txtBirthYear.Text)
+                    .CreditedAs = txtCreditedAs.Text
+                    .ParsedName = strParsedName
+                    .IsSelectable = isSelectable
+
+                    'Tooltip for Credited As Name:
+                    If txtCreditedAs.Text <> String.Empty Then
+                        .HasCreditedAs = True
+                        .CreditedTooltip = String.Format("Credited as {0}", txtCreditedAs.Text)
+                    End If
+
+                    ' With no SelectedValuePath, SelectedValue is the selected string itself.
+                    .Department = cboSection.SelectedValue
+                    .Job = cboRole.SelectedValue
+
+                End With
+
+                Return CrewMember
+
+            Catch ex As Exception
+                clsError.ShowError(ex)
+                Return Nothing
+            End Try
+
+        End Get
+    End Property
+
+End Class
+
+#End Region
+
+#Region "WinCastEdit"
+
+Partial Public Class winCastEdit
+
+    Sub Populate(ByVal CastMember As clsCast)
+
+        Try
+
+            'Parse FirstName | MiddleName | LastName:
+            Dim x() As String = CastMember.ParsedName.Split("|")
+
+            txtFirstName.Text = x(0)
+            txtMiddleName.Text = x(1)
+            txtLastName.Text = x(2)
+
+            With CastMember
+
+                txtBirthYear.Text = .BirthYear.ToString()
+                txtRole.Text = .Role
+                txtCreditedAs.Text = .CreditedAs
+
+                chkVoice.IsChecked = .Voice
+                chkUncredited.IsChecked = .Uncredited
+                chkPuppeteer.IsChecked = .Puppeteer
+
+            End With
+
+        Catch ex As Exception
+            clsError.ShowError(ex)
+        End Try
+
+    End Sub
+
+    Private Sub btnCancel_Click(sender As Object, e As RoutedEventArgs) Handles btnCancel.Click
+        Me.DialogResult = False
+    End Sub
+
+    Private Sub btnOK_Click(sender As Object, e As RoutedEventArgs) Handles btnOK.Click
+        Me.DialogResult = True
+    End Sub
+    Private Sub btnCopyName_Click(sender As Object, e As RoutedEventArgs) Handles btnCopyName.Click
+
+        txtCreditedAs.Text = String.Format("{0} {1} {2}", txtFirstName.Text, txtMiddleName.Text, txtLastName.Text).Trim().Replace("  ", " ")
+
+    End Sub
+
+    Public ReadOnly Property CastMember As clsCast
+        Get
+
+            Try
+
+                'Compile FullName:
+                Dim strFullName As String = String.Format("{0} {1} {2}", txtFirstName.Text, txtMiddleName.Text, txtLastName.Text)
+                strFullName = strFullName.Replace("  ", " ")
+
+                Dim strParsedName As String = String.Format("{0}|{1}|{2}", txtFirstName.Text, txtMiddleName.Text, txtLastName.Text)
+
+                CastMember = New clsCast(strFullName, txtRole.Text)
+                With CastMember
+
+                    'Simple Properties:
+                    .BirthYear = CInt(txtBirthYear.Text)
+                    .CreditedAs = txtCreditedAs.Text
+
+                    .ParsedName = strParsedName
+                    .Puppeteer = chkPuppeteer.IsChecked
+                    .Uncredited = chkUncredited.IsChecked
+                    .Voice = chkVoice.IsChecked
+
+                    'Tooltip for Credited As Name:
+                    If txtCreditedAs.Text <> String.Empty Then
+                        .HasCreditedAs = True
+                        .CreditedTooltip = String.Format("Credited as {0}", txtCreditedAs.Text)
+                    End If
+
+                End With
+
+                Return CastMember
+
+            Catch ex As Exception
+                clsError.ShowError(ex)
+                Return Nothing
+            End Try
+
+        End Get
+    End Property
+
+End Class
+
+#End Region
