@@ -82,7 +82,7 @@ Public Class MainWindow
             Dim CastText As New Text.StringBuilder
 
             CastText.AppendLine("<CastInformation>")
-            CastText.AppendLine(String.Format("<Title>{0}</Title>", m_SelectedTitle))
+            CastText.AppendLine(String.Format("<Title>{0}</Title>", Security.SecurityElement.Escape(m_SelectedTitle)))
             CastText.AppendLine("<Actors>")
 
             For Each cast In m_CastCollection
@@ -98,9 +98,9 @@ Public Class MainWindow
                     CastText.Append(String.Format("MiddleName=""{0}"" ", Name(1)))
                     CastText.Append(String.Format("LastName=""{0}"" ", Name(2)))
                     CastText.Append("BirthYear=""0"" ")                             ' Not included in the Tmdb data
-                    ' Quotes in the role become &quot; so a role such as Bob "The Hammer" stays
-                    ' inside the attribute.
-                    CastText.Append(String.Format("Role=""{0}"" ", cast.Role.Replace("""", "&quot;")))
+                    ' Quotes, ampersands and angle brackets in the role are escaped, so a role such
+                    ' as Bob "The Hammer" stays inside the attribute and the XML stays well-formed.
+                    CastText.Append(String.Format("Role=""{0}"" ", Security.SecurityElement.Escape(cast.Role)))
                     CastText.Append(String.Format("CreditedAs=""{0}"" ", cast.CreditedAs))
                     ' Boolean.ToString gives "True"/"False"; lowering gives "true"/"false".
                     CastText.Append(String.Format("Voice=""{0}"" ", cast.Voice.ToString.ToLower))
@@ -139,7 +139,7 @@ Public Class MainWindow
             Dim CrewText As New Text.StringBuilder
 
             CrewText.AppendLine("<CrewInformation>")
-            CrewText.AppendLine(String.Format("<Title>{0}</Title>", m_SelectedTitle))
+            CrewText.AppendLine(String.Format("<Title>{0}</Title>", Security.SecurityElement.Escape(m_SelectedTitle)))
             CrewText.AppendLine("<Credits>")
 
             For Each member In m_CrewCollection
