@@ -602,16 +602,16 @@ Public Class MainWindow
     End Sub
 
     Private Sub m_Bgw_DoWork(sender As Object, e As DoWorkEventArgs) Handles m_Bgw.DoWork
+        ' This runs on a worker thread, so results go only into this search's own list and counters,
+        ' handed back in e.Result; the list is filled in RunWorkerCompleted, back on the UI thread.
+        ' An earlier search that is still fetching thus never writes into a later one's results.
+        Dim HitCount As Integer = 0
+        Dim TotalExceeded As Boolean = False
+        Dim SearchList As New List(Of clsSearchItem)
         Try
-            ' This runs on a worker thread, so results go only into fields; the list is filled in
-            ' RunWorkerCompleted, back on the UI thread.
-            m_HitCount = 0
-            m_TotalExceeded = False
-
             'Process the searchstring from start to max 40 pages or max 20*40 hits
 
             Dim SearchText As String = e.Argument
-            m_SearchList = New List(Of clsSearchItem)
 
             If Not SearchText.Trim = String.Empty Then
 
@@ -621,7 +621,7 @@ Public Class MainWindow
 
                     ' Reassigned on every page, so the flag reflects the last page fetched. With
                     ' 55 total pages it is True and only pages 1 to 40 are read.
-                    m_TotalExceeded = res.TotalPages > 40
+                    TotalExceeded = res.TotalPages > 40
 
                     ' A search with no matches reports 0 total pages, so the loop ends after the
                     ' first request.
@@ -629,9 +629,9 @@ Public Class MainWindow
 
                     For Each movie In res.Results
                         ' With NarrowSearch on, only titles containing the search text
-                        ' (case-insensitive) are kept, and m_HitCount counts only those.
+                        ' (case-insensitive) are kept, and HitCount counts only those.
                         If Not clsSettings.NarrowSearch OrElse movie.Title.ToLower.Contains(SearchText.ToLower) Then
-                            m_HitCount += 1
+                            HitCount += 1
                             Dim hit As clsSearchItem
                             If movie.ReleaseDate.HasValue Then
                                 hit = New clsSearchItem(movie.Title, movie.ReleaseDate.Value.Year, movie.Id)
@@ -639,7 +639,7 @@ Public Class MainWindow
                                 hit = New clsSearchItem(movie.Title, 0, movie.Id)
                             End If
 
-                            m_SearchList.Add(hit)
+                            SearchList.Add(hit)
                         End If
                     Next
 
@@ -652,10 +652,16 @@ Public Class MainWindow
         Catch ex As Exception
             MessageBox.Show(ex.Message, "TmdbCheck", MessageBoxButton.OK, MessageBoxImage.Error)
         End Try
+        e.Result = Tuple.Create(SearchList, HitCount, TotalExceeded)
     End Sub
 
     Private Sub m_Bgw_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles m_Bgw.RunWorkerCompleted
         Try
+            Dim Found As Tuple(Of List(Of clsSearchItem), Integer, Boolean) = e.Result
+            m_SearchList = Found.Item1
+            m_HitCount = Found.Item2
+            m_TotalExceeded = Found.Item3
+
             ' Also removes the "*** Searching ***" placeholder.
             lstResult.Items.Clear()
 
