@@ -11,18 +11,19 @@ Public Class winSettings
 
   Private Sub btnOK_Click(sender As Object, e As RoutedEventArgs) Handles btnOK.Click
     Try
+      ' CSng throws on non-numeric text before any setting is stored, and the dialog then stays open.
+      Dim OpacitySelected As Single = CSng(txtTransparencySelected.Text)
+      Dim OpacityUnselected As Single = CSng(txtTransparencyUnselected.Text)
       clsSettings.ShowNonContributable = chkShow.IsChecked.Value
-      ' CSng throws on non-numeric text, and the settings before it are already stored while the
-      ' ones after it are not.
-      clsSettings.OpacitySelected = CSng(txtTransparencySelected.Text)
-      clsSettings.OpacityUnselected = CSng(txtTransparencyUnselected.Text)
+      clsSettings.OpacitySelected = OpacitySelected
+      clsSettings.OpacityUnselected = OpacityUnselected
       clsSettings.NarrowSearch = chkNarrow.IsChecked.Value
       clsSettings.DblClickTab = m_dblClickTab
       clsSettings.IncludeAdult = chkAdult.IsChecked.Value
+      Me.DialogResult = True
     Catch ex As Exception
       clsError.ShowError(ex)
     End Try
-    Me.DialogResult = True
 
   End Sub
 
