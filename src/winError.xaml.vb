@@ -47,7 +47,7 @@ Public Class winError
       Dim body As String = String.Format("{0} ver. {1}%0D%0ATime: {2}%0D%0AOS: {3}%0D%0A%0D%0A{4}",
                                          txtProgram.Text, txtVersion.Text,
                                          txtTime.Text, txtOS.Text,
-                                         txtError.Text.Replace(vbCrLf, "%0D%0A"))
+                                         txtError.Text.Replace(vbLf, "%0D%0A"))
       Process.Start(String.Format("mailto:{0}?subject={1}&body={2}", mailTo, subject, body))
     Catch ex As Exception
       MessageBox.Show("Unable to create email")
