@@ -132,7 +132,8 @@ Partial Public Class winCrewEdit
                 With CrewMember
 
                     'Simple Properties:
-                    .BirthYear = CInt(txtBirthYear.Text)
+                    ' An empty or non-numeric birth year is kept as 0, unknown, as Tmdb gives none.
+                    Integer.TryParse(txtBirthYear.Text, .BirthYear)
                     .CreditedAs = txtCreditedAs.Text
                     .ParsedName = strParsedName
                     .IsSelectable = isSelectable
@@ -224,7 +225,8 @@ Partial Public Class winCastEdit
                 With CastMember
 
                     'Simple Properties:
-                    .BirthYear = CInt(txtBirthYear.Text)
+                    ' An empty or non-numeric birth year is kept as 0, unknown, as Tmdb gives none.
+                    Integer.TryParse(txtBirthYear.Text, .BirthYear)
                     .CreditedAs = txtCreditedAs.Text
 
                     .ParsedName = strParsedName
