@@ -118,9 +118,9 @@ Partial Public Class winCrewEdit
 
                 'Compile FullName:
                 Dim strFullName As String = String.Format("{0} {1} {2}", txtFirstName.Text, txtMiddleName.Text, txtLastName.Text)
-                ' An empty middle name gives "Tom  Hanks", collapsed here to "Tom Hanks"; without
-                ' Trim, an empty first name leaves a leading space.
-                strFullName = strFullName.Replace("  ", " ")
+                ' An empty middle name gives "Tom  Hanks", collapsed here to "Tom Hanks"; Trim drops
+                ' the space an empty first or last name leaves, as Copy Name does.
+                strFullName = strFullName.Trim().Replace("  ", " ")
 
                 ' Empty parts are kept, so "Tom||Hanks" splits back into the same three boxes in
                 ' Populate.
@@ -217,7 +217,7 @@ Partial Public Class winCastEdit
 
                 'Compile FullName:
                 Dim strFullName As String = String.Format("{0} {1} {2}", txtFirstName.Text, txtMiddleName.Text, txtLastName.Text)
-                strFullName = strFullName.Replace("  ", " ")
+                strFullName = strFullName.Trim().Replace("  ", " ")
 
                 Dim strParsedName As String = String.Format("{0}|{1}|{2}", txtFirstName.Text, txtMiddleName.Text, txtLastName.Text)
 
