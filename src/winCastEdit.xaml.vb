@@ -7,11 +7,11 @@ Partial Public Class winCastEdit
         Try
 
             'Parse FirstName | MiddleName | LastName:
-            Dim x() As String = CastMember.ParsedName.Split("|")
+            Dim NameParts() As String = CastMember.ParsedName.Split("|")
 
-            txtFirstName.Text = x(0)
-            txtMiddleName.Text = x(1)
-            txtLastName.Text = x(2)
+            txtFirstName.Text = NameParts(0)
+            txtMiddleName.Text = NameParts(1)
+            txtLastName.Text = NameParts(2)
 
             With CastMember
 

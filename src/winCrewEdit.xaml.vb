@@ -13,13 +13,13 @@ Partial Public Class winCrewEdit
             m_Crew = CrewMember
 
             'Parse FirstName | MiddleName | LastName:
-            Dim x() As String = CrewMember.ParsedName.Split("|")
+            Dim NameParts() As String = CrewMember.ParsedName.Split("|")
 
             ' ParsedName must hold at least two "|" separators; with fewer, indexing throws, the
             ' error is shown and the remaining fields stay empty.
-            txtFirstName.Text = x(0)
-            txtMiddleName.Text = x(1)
-            txtLastName.Text = x(2)
+            txtFirstName.Text = NameParts(0)
+            txtMiddleName.Text = NameParts(1)
+            txtLastName.Text = NameParts(2)
 
             With CrewMember
 
@@ -65,9 +65,7 @@ Partial Public Class winCrewEdit
 
         Try
 
-            Dim arr = clsCommon.CrewRoleList(pSection)
-
-            For Each rolename In arr
+            For Each rolename In clsCommon.CrewRoleList(pSection)
 
                 cboRole.Items.Add(rolename)
 
