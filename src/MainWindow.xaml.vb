@@ -188,7 +188,7 @@ Public Class MainWindow
         End Try
     End Sub
 
-    Private Sub ListViewScrollViewer_PreviewMouseWheel(sender As Object, e As System.Windows.Input.MouseWheelEventArgs) Handles svwResult.PreviewMouseWheel
+    Private Sub svwResult_PreviewMouseWheel(sender As Object, e As System.Windows.Input.MouseWheelEventArgs) Handles svwResult.PreviewMouseWheel
         Try
 
             Dim scrollViewer As ScrollViewer = DirectCast(sender, ScrollViewer)
@@ -412,8 +412,6 @@ Public Class MainWindow
                 ' returns. Credits must be requested here because the loops below and LoadInfo
                 ' read movie.Credits.
                 Dim movie = m_Client.GetMovieAsync(iMovieID, TMDbLib.Objects.Movies.MovieMethods.Credits).Result
-                Dim c As TMDbLib.Objects.Movies.Cast
-                Dim NewCastMember As clsCast
 
                 'Save and show the title in the tabs and in the window title bar
                 m_SelectedTitle = lstResult.SelectedValue.Content
@@ -421,9 +419,8 @@ Public Class MainWindow
                 Me.Title = String.Format("TmdbCheck - {0}", m_SelectedTitle)
 
                 'Handle the cast list
-                For Each c In movie.Credits.Cast
-                    NewCastMember = New clsCast(c.Name, c.Character)
-                    m_CastCollection.Add(NewCastMember)
+                For Each castMember In movie.Credits.Cast
+                    m_CastCollection.Add(New clsCast(castMember.Name, castMember.Character))
                 Next
 
                 'Crew - parse to understand what the person actually did
