@@ -2,7 +2,7 @@ Imports System.Windows
 
 Public Class Application
   Public Shared IsActive As Boolean
-  Public Shared Event ActiveChanged(IsActive As Object)
+  Public Shared Event ActiveChanged(IsActive As Boolean)
 
   Private Sub Application_Activated(sender As Object, e As EventArgs) Handles Me.Activated
     IsActive = True
